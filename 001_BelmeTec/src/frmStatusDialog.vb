@@ -41,11 +41,11 @@ Friend Class frmStatusDialog
 		' "Pause" text exactly.
 		If cmdPause.Text = "Pause" Then
 			cmdPause.Text = "Resume"
-			DefInstance.Text = "Processing Paused."
+			Me.Text = "Processing Paused."
 			IsPaused = True
 		Else
 			cmdPause.Text = "Pause"
-			DefInstance.Text = "Processing..."
+			Me.Text = "Processing..."
 			IsPaused = False
 		End If
 	End Sub

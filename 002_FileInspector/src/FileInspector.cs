@@ -399,7 +399,7 @@ namespace FileInspector
                 {
                     FileType = "AutoCad";
                     fileExtension = "DWG";
-                    ret.Extension = "DWF";
+                    ret.Extension = "DWG";
                     ret.TypeName = "AutoCAD Drawing Database";
                     ret.MimeType = "application/dwg";
                     ret.ProgramId = "AutoCAD.Drawing.16";
@@ -640,7 +640,7 @@ namespace FileInspector
                     FileType = "Database";
                     fileExtension = "mdb";
                 }
-                else if (Operators.CompareString(Strings.Left(sBuffer, 5), "\0" + "a" + "s" + "m" + ":", false) == 0)
+                else if (Operators.CompareString(Strings.Left(sBuffer, 4), "PK" + "\x3" + "\x4", false) == 0)
                 {
                     isImage = false;
                     FileType = "Document";
@@ -810,7 +810,7 @@ namespace FileInspector
                                 }
                             }
 
-                            resolved = true;
+                            resolved = Operators.CompareString(FileType, "", false) != 0;
                         }
                         catch (Exception ex)
                         {
