@@ -1,11 +1,6 @@
-' The folder jobs of frmMain, driven through its own handlers. The form is made and never shown, so
-' its licence check doesn't run.
+' The folder jobs of frmMain, driven through its own handlers.
 Public Class FolderTests
-	Implements IDisposable
-
-	Private ReadOnly Folder As New TestFolder
-	Private ReadOnly Form As New frmMain
-	Private ReadOnly Answerer As New BoxAnswerer
+	Inherits FormTest
 
 	Private Shared Sub DoubleClickFolder(ByVal List As Microsoft.VisualBasic.Compatibility.VB6.DirListBox, ByVal Name As String)
 		List.SelectedIndex = List.Items.Cast(Of String).ToList().FindIndex(Function(Item) Item.Trim() = Name)
@@ -69,11 +64,5 @@ Public Class FolderTests
 		Assert.False(Form.optSkipFiles.Enabled)
 		Form.optOverwriteFiles.Checked = False
 		Assert.True(Form.optSkipFiles.Enabled)
-	End Sub
-
-	Public Sub Dispose() Implements IDisposable.Dispose
-		Answerer.Dispose()
-		Form.Dispose()
-		Folder.Dispose()
 	End Sub
 End Class

@@ -1,15 +1,11 @@
 ' Start Processing, run through frmMain's own processing on folders that the tests make, with the
-' status dialog that the run opens. The form is made and never shown, so its licence check doesn't run.
+' status dialog that the run opens.
 Public Class ProcessingTests
-	Implements IDisposable
+	Inherits FormTest
 
 	Private Const Png As String = ChrW(137) & "PNG" & vbCr & vbLf & ChrW(26) & vbLf & ChrW(0) & ChrW(0) & ChrW(0) & vbCr & "IHDR"
 	Private Const Gif As String = "GIF89a" & ChrW(1) & ChrW(0) & ChrW(1) & ChrW(0)
 	Private Const Pdf As String = "%PDF-1.4" & vbLf & "1 0 obj << /Type /Catalog >>"
-
-	Private ReadOnly Folder As New TestFolder
-	Private ReadOnly Form As New frmMain
-	Private ReadOnly Answerer As New BoxAnswerer
 
 	Public Sub New()
 		IO.Directory.CreateDirectory(IO.Path.Combine(Folder.Path, "In"))
@@ -125,11 +121,5 @@ Public Class ProcessingTests
 		Assert.Equal(Color.Red, Answerer.StatusDialog.CancelButton_Renamed.ForeColor)
 		Assert.True(Answerer.StatusDialog.CancelButton_Renamed.Font.Bold)
 		Assert.Single(Restored())
-	End Sub
-
-	Public Sub Dispose() Implements IDisposable.Dispose
-		Answerer.Dispose()
-		Form.Dispose()
-		Folder.Dispose()
 	End Sub
 End Class
