@@ -5,6 +5,7 @@ Friend Class BoxAnswerer
 	Implements IDisposable
 
 	Private ReadOnly Clock As New Timer With {.Interval = 1}
+	Private ReadOnly Poster As New Control
 	Private ReadOnly Answers As New Queue(Of KeyValuePair(Of DialogResult, String))
 	Public Boxes As Integer
 	Public StatusDialog As frmStatusDialog
@@ -13,6 +14,14 @@ Friend Class BoxAnswerer
 	Public Sub New()
 		AddHandler Clock.Tick, AddressOf Clock_Tick
 		Clock.Start()
+	End Sub
+
+	' Looks at the open forms at the next message that the test's thread takes, tick or not, so a
+	' form that a job shows before it first takes messages is seen even when the job ends before
+	' the clock's next tick.
+	Public Sub LookAtTheNextMessage()
+		Poster.CreateControl()
+		Poster.BeginInvoke(New EventHandler(AddressOf Clock_Tick), Poster, EventArgs.Empty)
 	End Sub
 
 	Public Sub Answer(ByVal Result As DialogResult, Optional ByVal Text As String = Nothing)
@@ -43,5 +52,6 @@ Friend Class BoxAnswerer
 
 	Public Sub Dispose() Implements IDisposable.Dispose
 		Clock.Dispose()
+		Poster.Dispose()
 	End Sub
 End Class

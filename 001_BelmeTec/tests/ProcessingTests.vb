@@ -16,6 +16,7 @@ Public Class ProcessingTests
 	End Sub
 
 	Private Sub StartProcessing()
+		Answerer.LookAtTheNextMessage()
 		GetType(frmMain).GetMethod("StartProcessing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, Nothing)
 	End Sub
 
