@@ -324,7 +324,7 @@ CREATEFOLDER:
 Err_Routine:
 		If MsgBox("Failed to create new folder. " & Err.Description, MsgBoxStyle.RetryCancel) = MsgBoxResult.Retry Then
 			' Retry asks for the folder name again.
-			GoTo CREATEFOLDER
+			Resume CREATEFOLDER
 		End If
 
 	End Sub

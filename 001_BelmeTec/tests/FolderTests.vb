@@ -44,11 +44,13 @@ Public Class FolderTests
 		Form.Dir2.Path = Folder.Path
 		Answerer.Answer(DialogResult.OK, "Taken")
 		Answerer.Answer(DialogResult.Retry)
+		Answerer.Answer(DialogResult.OK, "Taken")
+		Answerer.Answer(DialogResult.Retry)
 		Answerer.Answer(DialogResult.OK, "Restored")
 
 		GetType(frmMain).GetMethod("lnkNewFolder_LinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Form, New Object() {Form.lnkNewFolder, Nothing})
 
-		Assert.Equal(3, Answerer.Boxes)
+		Assert.Equal(5, Answerer.Boxes)
 		Assert.True(IO.Directory.Exists(IO.Path.Combine(Folder.Path, "Restored")))
 		Assert.Equal(IO.Path.Combine(Folder.Path, "Restored"), Form.Dir2.Path)
 	End Sub

@@ -336,7 +336,7 @@ namespace FileInspector
                     ret.ProgramId = "";
                     fileExtension = "emf";
                 }
-                else if (Operators.CompareString(Strings.Left(sBuffer, 4), "\0" + "\0" + "\x1" + "\0" + "\0", false) == 0)
+                else if (Operators.CompareString(Strings.Left(sBuffer, 4), "\0" + "\0" + "\x1" + "\0", false) == 0)
                 {
                     FileType = "Icon";
                     isImage = false;
@@ -346,7 +346,7 @@ namespace FileInspector
                     ret.ProgramId = "";
                     fileExtension = "ico";
                 }
-                else if (Operators.CompareString(Strings.Left(sBuffer, 4), "\0" + "\0" + "\x1" + "\0" + "\0", false) == 0)
+                else if (Operators.CompareString(Strings.Left(sBuffer, 4), "\0" + "\0" + "\x1" + "\0", false) == 0)
                 {
                     FileType = "Icon";
                     isImage = false;
@@ -498,7 +498,7 @@ namespace FileInspector
                 else if (Operators.CompareString(Strings.Left(sBuffer, 4), "RIFF", false) == 0)
                 {
                     isImage = false;
-                    FileType = "Audo\\Video";
+                    FileType = "Audio\\Video";
                     ret.Extension = "WAV";
                     ret.TypeName = "Waveform Audio";
                     ret.MimeType = "audio/wav";
@@ -507,7 +507,7 @@ namespace FileInspector
                 else if (Operators.CompareString(Strings.Left(sBuffer, 4), Conversions.ToString(Strings.Chr(215)) + Conversions.ToString(Strings.Chr(205)) + Conversions.ToString(Strings.Chr(198)) + Conversions.ToString(Strings.Chr(154)), false) == 0)
                 {
                     isImage = false;
-                    FileType = "Audo\\Video";
+                    FileType = "Audio\\Video";
                     ret.Extension = "WMF";
                     ret.TypeName = "Windows Media File";
                     ret.MimeType = "audio/wmf";
@@ -516,7 +516,7 @@ namespace FileInspector
                 else if (Operators.CompareString(Strings.Left(sBuffer, 4), "0" + "&" + Conversions.ToString(Strings.Chr(178)) + "u", false) == 0)
                 {
                     isImage = false;
-                    FileType = "Audo\\Video";
+                    FileType = "Audio\\Video";
                     ret.Extension = "WMV";
                     ret.TypeName = "Windows Media Video";
                     ret.MimeType = "video/wmv";
@@ -651,7 +651,7 @@ namespace FileInspector
                         ret.MimeType = "application/vnd.adobe.x-mars";
                         fileExtension = "mars";
                     }
-                    else if (Strings.InStr(sBuffer.Substring(0, 50), "[Content_Types].xml", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
+                    else if (Strings.InStr(Strings.Left(sBuffer, 50), "[Content_Types].xml", Microsoft.VisualBasic.CompareMethod.Binary) != 0)
                     {
                         ret.Extension = "DOCX";
                         ret.TypeName = "Microsoft Office Open XML Format Document";
@@ -679,14 +679,15 @@ namespace FileInspector
                             Microsoft.VisualBasic.VBMath.Randomize(DateAndTime.Timer);
                             string tmp = filepath + ".ext_ " + Strings.Format(DateAndTime.Now, "mmss") + Conversions.ToString(Microsoft.VisualBasic.VBMath.Rnd());
                             Microsoft.VisualBasic.FileSystem.FileCopy(filepath, tmp);
-                            RemoveOleHeader(tmp, "Document");
                             filepath = tmp;
                             IsEmbeddedHTML = true;
+                            RemoveOleHeader(tmp, "Document");
                         }
 
+                        OleDocumentPropertiesClass withBlock = null;
                         try
                         {
-                            var withBlock = new OleDocumentPropertiesClass();
+                            withBlock = new OleDocumentPropertiesClass();
                             withBlock.Open(filepath, true, DSOFile.dsoFileOpenOptions.dsoOptionOpenReadOnlyIfNoWriteAccess);
                             Debug.WriteLine("Filetype: " + withBlock.OleDocumentFormat + ": " + withBlock.OleDocumentType);
 
@@ -807,6 +808,7 @@ namespace FileInspector
                                 {
                                     isImage = false;
                                     withBlock.Close(false);
+                                    withBlock = null;
                                 }
                             }
 
@@ -823,6 +825,11 @@ namespace FileInspector
 
                             ProjectData.ClearProjectError();
                         }
+                        finally
+                        {
+                            if (withBlock != null)
+                                withBlock.Close(false);
+                        }
 
                         if (!resolved && Operators.CompareString(FileType, "", false) == 0)
                         {
@@ -836,6 +843,7 @@ namespace FileInspector
                                 DP.BindToFile(filepath);
                                 var Setting = DP.GetPropertySet(DPConsts.FMTID_SummaryInformation);
                                 FileType = Conversions.ToString(Setting.GetProperty(DocProps.SummaryInfo.siAppName));
+                                resolved = Operators.CompareString(FileType, "", false) != 0;
                             }
                             catch (Exception ex)
                             {
