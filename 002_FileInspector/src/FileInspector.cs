@@ -73,7 +73,7 @@ namespace FileInspector
 
         public void RemoveOleHeader(string filepath, string FileType)
         {
-            int i, k = 0;
+            int headerType = 0;
             int offset = 0;
             string tmp = null;
             string sBuffer;
@@ -83,11 +83,9 @@ namespace FileInspector
             {
                 try
                 {
-                    bool boolCreatedNew;
                     tmp = System.IO.Path.GetTempFileName();
 
-                    boolCreatedNew = My.MyProject.Computer.FileSystem.FileExists(tmp);
-                    if (boolCreatedNew)
+                    if (My.MyProject.Computer.FileSystem.FileExists(tmp))
                         My.MyProject.Computer.FileSystem.DeleteFile(tmp);
 
                     My.MyProject.Computer.FileSystem.CopyFile(filepath, tmp);
@@ -95,24 +93,22 @@ namespace FileInspector
                 catch (Exception ex)
                 {
                     ProjectData.SetProjectError(ex);
-                    var ex2 = ex;
-                    throw new Exception("Failed to create temporary backup of file before removing OLE header. Description: " + ex2.Message, ex2);
+                    throw new Exception("Failed to create temporary backup of file before removing OLE header. Description: " + ex.Message, ex);
                 }
 
-                object bytes = FileSystem.FileLen(filepath);
+                long bytes = FileSystem.FileLen(filepath);
                 {
-                    var withBlock = new System.IO.FileStream(filepath, System.IO.FileMode.Open);
+                    var stream = new System.IO.FileStream(filepath, System.IO.FileMode.Open);
                     try
                     {
-                        buffer = new byte[Conversions.ToInteger(Operators.SubtractObject(bytes, 1)) + 1];
-                        withBlock.Read(buffer, 0, Conversions.ToInteger(bytes));
-                        withBlock.Close();
+                        buffer = new byte[bytes];
+                        stream.Read(buffer, 0, (int)bytes);
+                        stream.Close();
                     }
                     finally
                     {
-                        bool boolCreatedNew = withBlock == null;
-                        if (!boolCreatedNew)
-                            withBlock.Dispose();
+                        if (stream != null)
+                            stream.Dispose();
                     }
 
                     if (buffer.Length < 128)
@@ -127,14 +123,13 @@ namespace FileInspector
 
                 // Determine OLE Header Type
                 if (Operators.CompareString(Strings.Left(sBuffer, 3), "FFL", false) == 0)
-                    k = 0;
+                    headerType = 0;
                 else if (Operators.CompareString(Strings.Left(sBuffer, 6), "OLEOBJ", false) == 0)
-                    k = 1;
+                    headerType = 1;
                 else if (Operators.CompareString(Strings.Left(sBuffer, 20), "OLEOBJStdFileEditing", false) == 0)
-                    k = 2;
+                    headerType = 2;
 
-                string ft = FileType;
-                switch (k)
+                switch (headerType)
                 {
                     case 0: // FFL
                         offset = Strings.InStr(1, sBuffer, "\x1A");
@@ -149,16 +144,16 @@ namespace FileInspector
                 }
 
                 {
-                    var withBlock = new System.IO.FileStream(filepath, System.IO.FileMode.Create);
+                    var stream = new System.IO.FileStream(filepath, System.IO.FileMode.Create);
                     try
                     {
-                        withBlock.Write(buffer, offset, buffer.Length - offset);
-                        withBlock.Close();
+                        stream.Write(buffer, offset, buffer.Length - offset);
+                        stream.Close();
                     }
                     finally
                     {
-                        if (withBlock != null)
-                            withBlock.Dispose();
+                        if (stream != null)
+                            stream.Dispose();
                     }
                 }
 
@@ -167,20 +162,18 @@ namespace FileInspector
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 if (tmp != null && My.MyProject.Computer.FileSystem.FileExists(tmp))
                 {
                     My.MyProject.Computer.FileSystem.DeleteFile(filepath);
                     My.MyProject.Computer.FileSystem.CopyFile(tmp, filepath);
                     My.MyProject.Computer.FileSystem.DeleteFile(tmp);
                 }
-                throw new Exception("Failed to remove OLE header from file [" + filepath + "]. Error: " + ex2.Message, ex2);
+                throw new Exception("Failed to remove OLE header from file [" + filepath + "]. Error: " + ex.Message, ex);
             }
             finally
             {
 
                 sBuffer = null;
-                i = 0;
                 offset = 0;
                 tmp = null;
             }
