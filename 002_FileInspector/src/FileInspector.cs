@@ -196,7 +196,7 @@ namespace FileInspector
             long size = 4096;
             char[] buffer;
             string sBuffer;
-            int X;
+            int headerLength;
 
             try
             {
@@ -220,15 +220,15 @@ namespace FileInspector
                 {
                     isEmbedded = true;
                     ret.Embedded = true;
-                    X = Strings.InStr(1, sBuffer, "\x1A");
-                    sBuffer = new string(buffer, X, (int)(size - X));
+                    headerLength = Strings.InStr(1, sBuffer, "\x1A");
+                    sBuffer = new string(buffer, headerLength, (int)(size - headerLength));
                 }
                 else if (Operators.CompareString(Strings.Left(sBuffer, 6), "OLEOBJ", false) == 0)
                 {
                     isEmbedded = true;
                     ret.Embedded = true;
-                    X = 56;
-                    sBuffer = new string(buffer, X, (int)(size - X));
+                    headerLength = 56;
+                    sBuffer = new string(buffer, headerLength, (int)(size - headerLength));
                 }
                 else if (Operators.CompareString(Strings.Left(sBuffer, 20), "OLEOBJStdFileEditing", false) == 0)
                 {
@@ -677,14 +677,14 @@ namespace FileInspector
                             RemoveOleHeader(tmp, "Document");
                         }
 
-                        OleDocumentPropertiesClass withBlock = null;
+                        OleDocumentPropertiesClass document = null;
                         try
                         {
-                            withBlock = new OleDocumentPropertiesClass();
-                            withBlock.Open(filepath, true, DSOFile.dsoFileOpenOptions.dsoOptionOpenReadOnlyIfNoWriteAccess);
-                            Debug.WriteLine("Filetype: " + withBlock.OleDocumentFormat + ": " + withBlock.OleDocumentType);
+                            document = new OleDocumentPropertiesClass();
+                            document.Open(filepath, true, DSOFile.dsoFileOpenOptions.dsoOptionOpenReadOnlyIfNoWriteAccess);
+                            Debug.WriteLine("Filetype: " + document.OleDocumentFormat + ": " + document.OleDocumentType);
 
-                            if (Operators.CompareString(withBlock.OleDocumentType, null, false) == 0)
+                            if (Operators.CompareString(document.OleDocumentType, null, false) == 0)
                             {
                                 if (Strings.InStr(1, sBuffer, "_" + "\0" + "_" + "\0" + "s" + "\0" + "u" + "\0", Microsoft.VisualBasic.CompareMethod.Binary) > 0)
                                 {
@@ -719,7 +719,7 @@ namespace FileInspector
                             }
                             else
                             {
-                                string strDocType = withBlock.OleDocumentType.ToUpper();
+                                string strDocType = document.OleDocumentType.ToUpper();
                                 bool closeDocument = true;
                                 if (Operators.CompareString(strDocType, "MICROSOFT OFFICE WORD", false) == 0)
                                 {
@@ -800,8 +800,8 @@ namespace FileInspector
                                 if (closeDocument)
                                 {
                                     isImage = false;
-                                    withBlock.Close(false);
-                                    withBlock = null;
+                                    document.Close(false);
+                                    document = null;
                                 }
                             }
 
@@ -810,7 +810,6 @@ namespace FileInspector
                         catch (Exception ex)
                         {
                             ProjectData.SetProjectError(ex);
-                            Exception ex2 = ex;
 
                             FileType = "";
                             isImage = false;
@@ -820,8 +819,8 @@ namespace FileInspector
                         }
                         finally
                         {
-                            if (withBlock != null)
-                                withBlock.Close(false);
+                            if (document != null)
+                                document.Close(false);
                         }
 
                         if (!resolved && Operators.CompareString(FileType, "", false) == 0)
@@ -834,14 +833,13 @@ namespace FileInspector
                                 DPConsts = new DocProps.ConstsClass();
                                 DP = new DocProps.DocPropertiesClass();
                                 DP.BindToFile(filepath);
-                                var Setting = DP.GetPropertySet(DPConsts.FMTID_SummaryInformation);
-                                FileType = Conversions.ToString(Setting.GetProperty(DocProps.SummaryInfo.siAppName));
+                                var summaryInformation = DP.GetPropertySet(DPConsts.FMTID_SummaryInformation);
+                                FileType = Conversions.ToString(summaryInformation.GetProperty(DocProps.SummaryInfo.siAppName));
                                 resolved = Operators.CompareString(FileType, "", false) != 0;
                             }
                             catch (Exception ex)
                             {
                                 ProjectData.SetProjectError(ex);
-                                Exception ex2 = ex;
 
                                 FileType = "";
                                 isImage = false;
@@ -1314,7 +1312,6 @@ namespace FileInspector
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                var ex2 = ex;
                 FileType = "Unknown";
                 fileExtension = "";
 
@@ -1341,7 +1338,6 @@ namespace FileInspector
                     catch (Exception ex)
                     {
                         ProjectData.SetProjectError(ex);
-                        var ex3 = ex;
                         ProjectData.ClearProjectError();
                     }
                 }
@@ -1371,21 +1367,18 @@ namespace FileInspector
 
         private bool ContainsInUnicode(string FindString, string TestString)
         {
-            char[] StrBldr = new char[FindString.Length * 2];
+            char[] unicodeChars = new char[FindString.Length * 2];
             int idx = 0;
-            bool ret;
-            string ext;
+            string unicodeFindString;
             while (idx <= FindString.Length - 1)
             {
-                StrBldr[idx * 2] = FindString[idx];
-                StrBldr[idx * 2 + 1] = '\0';
+                unicodeChars[idx * 2] = FindString[idx];
+                unicodeChars[idx * 2 + 1] = '\0';
                 idx += 1;
             }
 
-            ext = new string(StrBldr, 0, StrBldr.Length);
-            ret = TestString.Contains(ext);
-            ext = null;
-            return ret;
+            unicodeFindString = new string(unicodeChars, 0, unicodeChars.Length);
+            return TestString.Contains(unicodeFindString);
         }
     }
 }
