@@ -53,7 +53,6 @@ Friend Class frmStatusDialog
 	Private Sub frmStatusDialog_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Canceled = False
 		IsPaused = False
-		Canceled = False
         CancelButton_Renamed.Text = "Cancel"
         CancelButton_Renamed.ForeColor = System.Drawing.Color.Blue
     End Sub
